@@ -12,6 +12,18 @@ Partial Public Class Okno
     End Property
 
     ''' <summary>
+    ''' Creates HEX and loads the firmware image that the program ships into HEX_Soubor, so that
+    ''' Load can parse it.
+    ''' </summary>
+    Public Sub New()
+        InitializeComponent()
+        ReDim HEX(&HF7FF)
+        Using soubor As New StreamReader(GetType(Okno).Assembly.GetManifestResourceStream("DMS_update.Firmware.hex"))
+            HEX_Soubor = soubor.ReadToEnd()
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Parses the text in HEX_Soubor into the HEX buffer as Intel HEX style records and sets
     ''' HEX_Konec. It runs once, because HEX_Soubor is cleared at the end and a second call would
     ''' fail on IndexOf.

@@ -68,7 +68,7 @@ Partial Public Class Okno
     ''' This starts False until set.
     ''' </summary>
     Dim Library_OK As Boolean
-    Dim DriverMsgBox As Driver_message
+    Dim DriverMsgBox As New Driver_message(Me)
 
 #End Region
 
