@@ -14,7 +14,7 @@ for argument in "$@"; do
         *) devices=$argument ;;
     esac
 done
-./build.sh >/dev/null
+./build.sh
 mkdir -p run
 cp "$devices" run/devices.txt
 # Under Mono the program looks for the library as "\FTD2XX.DLL" in the current folder.
