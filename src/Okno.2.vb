@@ -58,16 +58,17 @@ Partial Public Class Okno
                 ' buffer throws IndexOutOfRangeException.
                 HEX(a + i) = Convert.ToByte(HEX_Soubor.Substring(radek_start + 9 + 2 * i, 2), 16)
             Next
+            ' Comes only from the last line with data, not from the end-of-file record.
+            If c > 0 Then HEX_Konec = a + c
             radek_start = radek_konec + 1
         Loop
 
-        ' Comes only from the last line parsed. For example, a record at &H1F80 with 16 bytes ends
-        ' at &H1F90; \ 256 gives page 31, so BW_DoWork sends pages 0..31.
-        HEX_Konec = a + c
-        HEX_Konec = HEX_Konec \ 256
+        ' For example, a record at &H1F80 with 16 bytes ends at &H1F90; \ 256 gives page 31, so
+        ' BW_DoWork sends pages 0..31. An image ending at &H2000 ends in page 31 too.
         If (HEX_Konec Mod 256 = 0) Then
             HEX_Konec -= 1
         End If
+        HEX_Konec = HEX_Konec \ 256
 
         HEX_Soubor = Nothing
     End Sub
@@ -226,7 +227,8 @@ Partial Public Class Okno
     ''' </summary>
     Private Sub Zkontroluj_Zarizeni()
         Dim query As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_PnPEntity WHERE deviceid LIKE 'USB%'")
-        For Each obj As System.Management.ManagementObject In query.Get()
+        Dim zarizeni As System.Management.ManagementObjectCollection = query.Get()
+        For Each obj As System.Management.ManagementObject In zarizeni
             If obj("ConfigManagerErrorCode").ToString() <> "0" Then
                 Try
                     ' IDs shorter than 21 characters throw in Substring; the empty Catch skips
@@ -239,6 +241,8 @@ Partial Public Class Okno
                 End Try
             End If
         Next
+        zarizeni.Dispose()
+        query.Dispose()
     End Sub
 
     ''' <summary>
@@ -362,6 +366,9 @@ Partial Public Class Okno
                             Radek(3) = Radek(3).Substring(4, 4)
                             Polozka = New ListViewItem(Radek)
                             Seznam_DMS.Items.Add(Polozka)
+                        Else
+                            ' A meter that is not listed has no item to close its handle later.
+                            FT_Close(DMS)
                         End If
                     End If
                 Next

@@ -1,10 +1,16 @@
 Public Class AktualizaceTests
 
-    <Fact>
-    Public Sub Aktualizace_zapise_obraz_do_merice()
+    ''' <param name="obraz">"" for the image that the program ships; else one ending on a page
+    ''' boundary, at &H200, with the end-of-file record on a line of its own.</param>
+    <Theory>
+    <InlineData("")>
+    <InlineData(":1001F0000102030405060708090A0B0C0D0E0F1077" + vbCrLf + ":00000001FF" + vbCrLf)>
+    Public Sub Aktualizace_zapise_obraz_do_merice(ByVal obraz As String)
         Dim slozka As String = Priprav("Evnoren Pressure Meter;DMS 02;10234;1.13;5A10;1" + vbLf)
         Using okno As New Okno()
+            If obraz <> "" Then okno.HEX_Soubor = obraz
             okno.Show()
+            Assert.Equal(1, okno.HEX_Konec)
             Dim dotazy As List(Of Form) = Odpovidej(AddressOf okno.Tlacitko_Update.PerformClick, "Yes")
             Assert.Equal("Do you really want to update selected DMS (SN: 10234, FW: 1.13) firmware to version 1.15?", Zprava(dotazy.Single()))
             Assert.False(okno.ControlPanel.Visible)

@@ -43,6 +43,22 @@ Public Class OknoTests
     End Sub
 
     <Fact>
+    Public Sub Scan_zavre_merice_ktery_neodpovida()
+        Priprav(Meric)
+        ' The meter is left in its loader, as a failed update leaves it, so it answers no query.
+        Dim dms As Integer
+        Assert.True(Knihovna_USB.OpenByIndex(0, dms) AndAlso Knihovna_USB.SetCommunication230400(dms) AndAlso Knihovna_USB.Evnoren_ResetProgram_DMS(dms))
+        Knihovna_USB.FT_Close(dms)
+        Using okno As New Okno()
+            okno.Show()
+            Assert.Equal(0, okno.Seznam_DMS.Items.Count)
+            ' The scan closed the meter again, so the next one can open it.
+            Assert.True(Knihovna_USB.OpenByIndex(0, dms))
+            Knihovna_USB.FT_Close(dms)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub Scan_bez_knihovny_hlasi_jeji_chybeni()
         Priprav(Meric, knihovna:=False)
         Using okno As New Okno()

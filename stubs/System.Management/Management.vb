@@ -5,6 +5,8 @@
 Namespace System.Management
 
     Public Class ManagementObjectSearcher
+        Inherits ComponentModel.Component
+
         ''' <summary>
         ''' Every device of the file is a USB device, so the query's condition keeps them all.
         ''' </summary>
@@ -46,6 +48,8 @@ Namespace System.Management
     End Class
 
     Public Class ManagementObjectCollection
+        Implements IDisposable
+
         Private ReadOnly _Objekty As List(Of ManagementBaseObject)
 
         Friend Sub New(ByVal objekty As List(Of ManagementBaseObject))
@@ -55,6 +59,9 @@ Namespace System.Management
         Public Function GetEnumerator() As ManagementObjectEnumerator
             Return New ManagementObjectEnumerator(_Objekty)
         End Function
+
+        Public Sub Dispose() Implements IDisposable.Dispose
+        End Sub
 
         Public Class ManagementObjectEnumerator
             Implements IDisposable
