@@ -1,5 +1,3 @@
-Imports System.Management
-
 Partial Public Class Okno
     Inherits System.Windows.Forms.Form
 

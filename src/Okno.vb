@@ -1,6 +1,3 @@
-Imports System.Xml.XPath
-Imports System.Management
-
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Public Class Okno
     Inherits System.Windows.Forms.Form
