@@ -14,15 +14,10 @@ Partial Public Class Okno
                 Return _Handle
             End Get
         End Property
-        ''' <summary>
-        ''' Leaves HEX as Nothing and Handle as 0.
-        ''' </summary>
         Public Sub New()
         End Sub
 
         Public Sub New(ByVal x() As Byte, ByVal y As Integer)
-            ' Keeps the caller's array itself, not a copy, so later changes to it show through
-            ' HEX.
             _Hex = x
             _Handle = y
         End Sub

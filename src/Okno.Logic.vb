@@ -3,8 +3,6 @@ Imports System.IO
 Partial Public Class Okno
     Inherits System.Windows.Forms.Form
 
-    'Required by the Windows Form Designer
-
     Public ReadOnly Property Verze
         Get
             Return _Verze
@@ -267,8 +265,8 @@ Partial Public Class Okno
         Dim vysledek As Boolean = True
 
         For i As Integer = 0 To HEX_Konec
-            ' CByte limits the page index to 0..255. VB And is not short-circuit, so every page is
-            ' still sent after a failed one, and the result is False if any page failed.
+            ' VB And is not short-circuit, so every page is still sent after a failed one, and the
+            ' result is False if any page failed.
             vysledek = vysledek And Knihovna_USB.ADUC_Q(argumenty.Handle, CByte(i), argumenty.HEX)
             ' The value reported is the page index, matching UpdateProgressBar.Maximum =
             ' HEX_Konec.

@@ -6,18 +6,9 @@ Partial Public Class Okno
 
     Private Const _Verze As String = "1.15"
 
-    ''' <summary>
-    ''' HEX_Konec below starts at 0 until set.
-    ''' </summary>
     Public HEX_Soubor As String
-    ''' <summary>
-    ''' This is declared without bounds, so the array is Nothing until something assigns it.
-    ''' </summary>
     Public HEX() As Byte
     Public HEX_Konec As Integer
-    ''' <summary>
-    ''' Dim fields in a class are Private. These texts stay Nothing until they are assigned.
-    ''' </summary>
     Dim str_Refresh As String
     Dim str_Refreshing As String
     Dim str_Update As String
@@ -61,9 +52,6 @@ Partial Public Class Okno
     Dim _str_Driver_Radek_2 As String
     Dim _str_Driver_Radek_3 As String
     Dim LSI As ListViewItem
-    ''' <summary>
-    ''' This starts False until set.
-    ''' </summary>
     Dim Library_OK As Boolean
     Dim DriverMsgBox As New Driver_message(Me)
 
@@ -72,10 +60,6 @@ Partial Public Class Okno
     'Required by the Windows Form Designer
     Private components As System.ComponentModel.IContainer
 
-    ''' <summary>
-    ''' These are declared WithEvents so that Handles clauses follow whatever object the field
-    ''' holds. Assigning a new control to a field moves its handlers with it.
-    ''' </summary>
     Friend WithEvents ControlPanel As System.Windows.Forms.Panel
     Friend WithEvents Tlacitko_Update As System.Windows.Forms.Button
     Friend WithEvents Tlacitko_Scan As System.Windows.Forms.Button
@@ -91,11 +75,6 @@ Partial Public Class Okno
     Friend WithEvents UpdateMessage As System.Windows.Forms.Label
     Friend WithEvents Status As System.Windows.Forms.Label
     Friend WithEvents Help As System.Windows.Forms.RichTextBox
-    ''' <summary>
-    ''' Any DoWork handler of a BackgroundWorker runs on a thread-pool thread, so it must not touch
-    ''' these controls directly. Progress and completion events are raised on the thread that called
-    ''' RunWorkerAsync.
-    ''' </summary>
     Friend WithEvents BW As System.ComponentModel.BackgroundWorker
     Friend WithEvents Obsah As System.Windows.Forms.Panel
     Friend WithEvents LinkLabel4 As System.Windows.Forms.LinkLabel
