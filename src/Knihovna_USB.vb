@@ -5,7 +5,7 @@
 ''' </summary>
 Module Knihovna_USB
 
-    Private Const FT_OK As Integer = 0
+    Public Const FT_OK As Integer = 0
     Private Const FT_LIST_NUMBER_ONLY As Integer = &H80000000
     Private Const FT_LIST_BY_INDEX As Integer = &H40000000
     Private Const FT_OPEN_BY_DESCRIPTION As Integer = 2

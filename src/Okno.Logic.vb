@@ -3,7 +3,7 @@ Imports System.IO
 Partial Public Class Okno
     Inherits System.Windows.Forms.Form
 
-    Public ReadOnly Property Verze
+    Public ReadOnly Property Verze As String
         Get
             Return _Verze
         End Get
@@ -28,7 +28,7 @@ Partial Public Class Okno
     ''' </summary>
     Sub Zpracuj_HEX()
         Dim radek_konec As Integer
-        Dim radek_start As Integer = 0
+        Dim radek_start As Integer
         Dim c As Integer
         Dim a As Integer
 
@@ -37,9 +37,6 @@ Partial Public Class Okno
         For i As Integer = 0 To &HF7FF
             HEX(i) = &HFF
         Next
-
-        radek_konec = 0
-        radek_start = 0
 
         Do
             ' Only lines ending in LF are parsed; a last line without a trailing LF is skipped. A
@@ -101,11 +98,9 @@ Partial Public Class Okno
     ''' </summary>
     Sub AddFormatedText(ByVal Text As String, ByVal Style As FontStyle, ByVal Color As System.Drawing.Color)
         Dim poz As Integer = Len(Help.Text)
-        Dim delka As Integer = Len(Text)
         Help.AppendText(Text)
-        Help.Select(poz, delka)
-        Dim fnt As New Font("Microsoft Sans Serif", 8, Style)
-        Help.SelectionFont = fnt
+        Help.Select(poz, Len(Text))
+        Help.SelectionFont = New Font("Microsoft Sans Serif", 8, Style)
         Help.SelectionColor = Color
     End Sub
 
@@ -248,12 +243,7 @@ Partial Public Class Okno
     ''' </summary>
     Private Sub Zkontroluj_Knihovnu()
         'kontrola ftd2xx.dll
-        Dim knihovna As String = System.Environment.SystemDirectory
-        If (File.Exists(knihovna + "\FTD2XX.DLL")) Then
-            Library_OK = True
-        Else
-            Library_OK = False
-        End If
+        Library_OK = File.Exists(System.Environment.SystemDirectory + "\FTD2XX.DLL")
     End Sub
 
     ''' <summary>
@@ -334,7 +324,6 @@ Partial Public Class Okno
         If Library_OK Then
             If ScanDevices() Then
                 Dim Radek(3) As String
-                Dim Polozka As ListViewItem
 
                 Dim DMS As Integer
 
@@ -362,8 +351,7 @@ Partial Public Class Okno
                             ' Four characters are kept so the result can be compared directly with
                             ' Verze, e.g. "1.15".
                             Radek(3) = Radek(3).Substring(4, 4)
-                            Polozka = New ListViewItem(Radek)
-                            Seznam_DMS.Items.Add(Polozka)
+                            Seznam_DMS.Items.Add(New ListViewItem(Radek))
                         Else
                             ' A meter that is not listed has no item to close its handle later.
                             FT_Close(DMS)
@@ -438,7 +426,7 @@ Partial Public Class Okno
             'vyčistit buffer
             Knihovna_USB.FT_Purge(dmsHandle, 3)
             'aktivace bootloaderu
-            odpoved = IIf(FT_SetTimeouts(dmsHandle, 5000, 500) = 0, True, False)
+            odpoved = (FT_SetTimeouts(dmsHandle, 5000, 500) = FT_OK)
             ' Each step uses non-short-circuit And, so all steps run even after one fails, and
             ' only the combined result decides whether pages are sent.
             odpoved = odpoved And Evnoren_ResetProgram_DMS(dmsHandle)
@@ -448,8 +436,7 @@ Partial Public Class Okno
             odpoved = odpoved And ADUC_C(dmsHandle)
 
             If odpoved Then
-                Dim argumenty As ARGS = New ARGS(HEX, dmsHandle)
-                BW.RunWorkerAsync(argumenty)
+                BW.RunWorkerAsync(New ARGS(HEX, dmsHandle))
             Else
                 ' On failure OK is enabled at once so the user can go back; the panel stays hidden
                 ' until then.
@@ -552,17 +539,17 @@ Partial Public Class Okno
     Private Sub ResizeColumns()
         Select Case (Seznam_DMS.Width Mod 3)
             Case 0
-                Sloupec_Typ.Width = CInt(Seznam_DMS.Width / 3)
-                Sloupec_SN.Width = CInt(Seznam_DMS.Width / 3)
-                Sloupec_FW.Width = CInt(Seznam_DMS.Width / 3)
+                Sloupec_Typ.Width = Seznam_DMS.Width \ 3
+                Sloupec_SN.Width = Seznam_DMS.Width \ 3
+                Sloupec_FW.Width = Seznam_DMS.Width \ 3
             Case 1
-                Sloupec_Typ.Width = CInt((Seznam_DMS.Width - 1) / 3 + 1)
-                Sloupec_SN.Width = CInt((Seznam_DMS.Width - 1) / 3)
-                Sloupec_FW.Width = CInt((Seznam_DMS.Width - 1) / 3)
+                Sloupec_Typ.Width = (Seznam_DMS.Width - 1) \ 3 + 1
+                Sloupec_SN.Width = (Seznam_DMS.Width - 1) \ 3
+                Sloupec_FW.Width = (Seznam_DMS.Width - 1) \ 3
             Case 2
-                Sloupec_Typ.Width = CInt((Seznam_DMS.Width - 2) / 3 + 1)
-                Sloupec_SN.Width = CInt((Seznam_DMS.Width - 2) / 3)
-                Sloupec_FW.Width = CInt((Seznam_DMS.Width - 2) / 3 + 1)
+                Sloupec_Typ.Width = (Seznam_DMS.Width - 2) \ 3 + 1
+                Sloupec_SN.Width = (Seznam_DMS.Width - 2) \ 3
+                Sloupec_FW.Width = (Seznam_DMS.Width - 2) \ 3 + 1
         End Select
     End Sub
 
