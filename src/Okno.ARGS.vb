@@ -17,9 +17,9 @@ Partial Public Class Okno
         Public Sub New()
         End Sub
 
-        Public Sub New(ByVal x() As Byte, ByVal y As Integer)
-            _Hex = x
-            _Handle = y
+        Public Sub New(ByVal obraz() As Byte, ByVal dmsHandle As Integer)
+            _Hex = obraz
+            _Handle = dmsHandle
         End Sub
 
     End Class

@@ -29,8 +29,8 @@ Partial Public Class Okno
     Sub Zpracuj_HEX()
         Dim radek_konec As Integer
         Dim radek_start As Integer
-        Dim c As Integer
-        Dim a As Integer
+        Dim pocet As Integer
+        Dim adresa As Integer
 
         ' Fills 0..&HF7FF (&HF800 bytes, 248 pages of 256) with &HFF, so any byte no record covers
         ' is sent as &HFF. HEX must have at least &HF800 elements.
@@ -46,15 +46,15 @@ Partial Public Class Okno
             ' Offset 0 is the record mark, 1..2 the byte count and 3..6 the address. The record
             ' type at 7..8 is never read, so every record, whatever its type, is copied into HEX.
             ' Bad hex digits throw FormatException.
-            c = Convert.ToInt32(HEX_Soubor.Substring(radek_start + 1, 2), 16)
-            a = Convert.ToInt32(HEX_Soubor.Substring(radek_start + 3, 4), 16)
-            For i As Integer = 0 To c - 1
+            pocet = Convert.ToInt32(HEX_Soubor.Substring(radek_start + 1, 2), 16)
+            adresa = Convert.ToInt32(HEX_Soubor.Substring(radek_start + 3, 4), 16)
+            For i As Integer = 0 To pocet - 1
                 ' Data starts at offset 9, two hex digits per byte. A record reaching past the HEX
                 ' buffer throws IndexOutOfRangeException.
-                HEX(a + i) = Convert.ToByte(HEX_Soubor.Substring(radek_start + 9 + 2 * i, 2), 16)
+                HEX(adresa + i) = Convert.ToByte(HEX_Soubor.Substring(radek_start + 9 + 2 * i, 2), 16)
             Next
             ' Comes only from the last line with data, not from the end-of-file record.
-            If c > 0 Then HEX_Konec = a + c
+            If pocet > 0 Then HEX_Konec = adresa + pocet
             radek_start = radek_konec + 1
         Loop
 
@@ -325,28 +325,28 @@ Partial Public Class Okno
             If ScanDevices() Then
                 Dim Radek(3) As String
 
-                Dim DMS As Integer
+                Dim dmsHandle As Integer
 
                 ' Only devices whose description is one of these two strings are opened and
                 ' queried.
                 For i As Integer = 0 To FT_NumberOfDevices - 1
                     If (FT_DeviceString(i) = "Evnoren Pressure Meter" Or FT_DeviceString(i) = "MITEZA Pressure Meter") AndAlso _
-                        OpenByIndex(i, DMS) Then
+                        OpenByIndex(i, dmsHandle) Then
 
                         ' Handshake order: 300 ms timeouts, Evnoren_b_DMS sent at 230400 baud,
                         ' then the queries at 9600 baud.
-                        FT_SetTimeouts(DMS, 300, 300)
-                        SetCommunication230400(DMS)
-                        Evnoren_b_DMS(DMS)
-                        SetCommunication9600(DMS)
+                        FT_SetTimeouts(dmsHandle, 300, 300)
+                        SetCommunication230400(dmsHandle)
+                        Evnoren_b_DMS(dmsHandle)
+                        SetCommunication9600(dmsHandle)
                         ' And evaluates all three queries; the device is listed only if all of
                         ' them succeed.
-                        If Evnoren_I_DMS(DMS, Radek(3)) And _
-                            Evnoren_SerialNumber_Univ(DMS, Radek(2)) And _
-                            Evnoren_Type_DMS(DMS, Radek(1)) Then
+                        If Evnoren_I_DMS(dmsHandle, Radek(3)) And _
+                            Evnoren_SerialNumber_Univ(dmsHandle, Radek(2)) And _
+                            Evnoren_Type_DMS(dmsHandle, Radek(1)) Then
                             ' Item layout: text = handle, subitem 1 = type, 2 = serial number, 3 =
                             ' firmware version.
-                            Radek(0) = Convert.ToString(DMS)
+                            Radek(0) = Convert.ToString(dmsHandle)
                             Radek(2) = Radek(2).Substring(3, 5)
                             ' Four characters are kept so the result can be compared directly with
                             ' Verze, e.g. "1.15".
@@ -354,7 +354,7 @@ Partial Public Class Okno
                             Seznam_DMS.Items.Add(New ListViewItem(Radek))
                         Else
                             ' A meter that is not listed has no item to close its handle later.
-                            FT_Close(DMS)
+                            FT_Close(dmsHandle)
                         End If
                     End If
                 Next
@@ -470,13 +470,13 @@ Partial Public Class Okno
         If CType(sender, ListView).SelectedItems.Count > 0 Then
             ' Remembers the last real selection, because a click on empty space clears
             ' SelectedItems.
-            LSI = CType(sender, ListView).SelectedItems(0)
+            Posledni_Vyber = CType(sender, ListView).SelectedItems(0)
         End If
     End Sub
 
     Private Sub Seznam_DMS_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Seznam_DMS.MouseUp
         If (Seznam_DMS.Items.Count > 0) AndAlso (Seznam_DMS.SelectedItems.Count <= 0) Then
-            Seznam_DMS.Items.Item(LSI.Index).Selected = True
+            Seznam_DMS.Items.Item(Posledni_Vyber.Index).Selected = True
         End If
     End Sub
 

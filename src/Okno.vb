@@ -51,7 +51,7 @@ Partial Public Class Okno
     Dim _str_Driver_Radek_1 As String
     Dim _str_Driver_Radek_2 As String
     Dim _str_Driver_Radek_3 As String
-    Dim LSI As ListViewItem
+    Dim Posledni_Vyber As ListViewItem
     Dim Library_OK As Boolean
     Dim DriverMsgBox As New Driver_message(Me)
 
